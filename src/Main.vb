@@ -40,13 +40,14 @@ Module Main
                     End If
                 Next
 
-                Dim cl As New SmtpClient("mail.mailer.example", 587)
-                cl.EnableSsl = True
-                cl.DeliveryMethod = SmtpDeliveryMethod.Network
-                cl.UseDefaultCredentials = False
-                ' The sender address is also the login name.
-                cl.Credentials = New System.Net.NetworkCredential(m.From.Address, DecodedPass)
-                cl.Send(m)
+                Using cl As New SmtpClient("mail.mailer.example", 587)
+                    cl.EnableSsl = True
+                    cl.DeliveryMethod = SmtpDeliveryMethod.Network
+                    cl.UseDefaultCredentials = False
+                    ' The sender address is also the login name.
+                    cl.Credentials = New System.Net.NetworkCredential(m.From.Address, DecodedPass)
+                    cl.Send(m)
+                End Using
             End If
 
         Catch ex As Exception
