@@ -22,8 +22,8 @@ Module Main
                 ' Commas and semicolons may be mixed. An empty entry, such as from a trailing
                 ' separator, makes Add throw, which ends in the message box.
                 For Each str In CommandLineArgs(1).Split(","c)
-                    For Each mstr As String In str.Trim.Split(";"c)
-                        m.To.Add(mstr.Trim)
+                    For Each address As String In str.Trim.Split(";"c)
+                        m.To.Add(address.Trim)
                     Next
                 Next
 
